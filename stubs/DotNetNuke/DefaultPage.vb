@@ -28,7 +28,7 @@ Namespace DotNetNuke.Framework
             If _settingsControl IsNot Nothing Then
                 Dim cmdUpdate As New LinkButton With {.ID = "cmdUpdate", .Text = "Update"}
                 AddHandler cmdUpdate.Click, Sub(sender, args) _settingsControl.UpdateSettings()
-                ContentPane.Controls.Add(cmdUpdate)
+                objControl.Controls.Add(cmdUpdate)
             End If
         End Sub
 

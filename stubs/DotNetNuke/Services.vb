@@ -1,6 +1,8 @@
 ' Stand-in for DotNetNuke's services (the host portal is not rebuilt): resource strings from the
 ' control's .resx, module errors shown in the control, and mail through System.Net.Mail (web.config
 ' sends it to a pickup folder, the SMTP server's stand-in).
+Imports System.Configuration
+Imports System.Net.Configuration
 Imports System.Net.Mail
 Imports System.Threading
 Imports System.Web.UI
@@ -35,7 +37,9 @@ Namespace DotNetNuke.Services.Mail
     Public Class Mail
         Public Shared Function SendMail(ByVal MailFrom As String, ByVal MailTo As String, ByVal Bcc As String, ByVal Subject As String, ByVal Body As String, ByVal Attachment As String, ByVal BodyType As String, ByVal SMTPServer As String, ByVal SMTPAuthentication As String, ByVal SMTPUsername As String, ByVal SMTPPassword As String) As String
             Using message As New MailMessage(MailFrom, MailTo, Subject, Body) With {.IsBodyHtml = (BodyType = "html")}
-                Using client As New SmtpClient
+                ' Mono's SmtpClient reads no delivery method from web.config, so it is set from there here.
+                Dim smtp As SmtpSection = CType(ConfigurationManager.GetSection("system.net/mailSettings/smtp"), SmtpSection)
+                Using client As New SmtpClient With {.DeliveryMethod = smtp.DeliveryMethod, .PickupDirectoryLocation = smtp.SpecifiedPickupDirectory.PickupDirectoryLocation}
                     client.Send(message)
                 End Using
             End Using
