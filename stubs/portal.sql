@@ -25,7 +25,7 @@ INSERT IGNORE INTO {databaseOwner}{objectQualifier}ModuleSettings VALUES
     (1, 'ShowGravatars', 'True'), (1, 'GravatarImageWidth', '40'), (1, 'GravatarRating', 'G'),
     (1, 'ShowCommentTitle', 'True'), (1, 'ShowWebsite', 'True'), (1, 'DateFormat', 'yyyy-MM-dd HH:mm'),
     (1, 'EmailNotification', 'True'), (1, 'ShowSocialBookmarks', 'True'),
-    (2, 'MustApproveAnonymous', 'True'), (2, 'UseCaptcha', 'True');
+    (2, 'MustApproveAnonymous', 'True'), (2, 'UseCaptcha', 'True'), (2, 'ShowGravatars', 'True'), (2, 'GravatarImageWidth', '40');
 REPLACE INTO {databaseOwner}{objectQualifier}DMX_Entries VALUES
     (1, 2, 'Document', 'Getting started', 2),
     (2, 1, 'Link', 'Portal home', 1);
