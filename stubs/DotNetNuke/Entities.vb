@@ -104,7 +104,6 @@ Namespace DotNetNuke.Entities.Users
 
     Public Class UserInfo
         Public Property UserID As Integer = -1
-        Public Property Username As String = ""
         Public Property DisplayName As String = ""
         Public Property Email As String = ""
         Public Property Roles As String() = New String() {}
@@ -116,7 +115,7 @@ Namespace DotNetNuke.Entities.Users
             Dim table As DataTable = Rows("SELECT * FROM {t}Users WHERE " & condition & " = @p0", value)
             If table.Rows.Count = 0 Then Return Nothing
             Dim row As DataRow = table.Rows(0)
-            Dim objUser As New UserInfo With {.UserID = CInt(row("UserID")), .Username = CStr(row("Username")), .DisplayName = CStr(row("DisplayName")), .Email = CStr(row("Email")), .Roles = CStr(row("Roles")).Split(","c)}
+            Dim objUser As New UserInfo With {.UserID = CInt(row("UserID")), .DisplayName = CStr(row("DisplayName")), .Email = CStr(row("Email")), .Roles = CStr(row("Roles")).Split(","c)}
             objUser.Profile.Properties("Website") = If(IsDBNull(row("Website")), Nothing, row("Website"))
             Return objUser
         End Function

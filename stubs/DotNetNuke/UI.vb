@@ -25,6 +25,7 @@ Namespace DotNetNuke.UI.WebControls
             Return False
         End Function
 
+        ' The typed code raises no event of its own: IsValid is read by the page's handler.
         Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
         End Sub
 
