@@ -38,7 +38,6 @@ Namespace DotNetNuke.Entities.Modules
     Public Class PortalModuleBase
         Inherits System.Web.UI.UserControl
 
-        Private _userInfo As Users.UserInfo
         Public Property ModuleConfiguration As ModuleInfo
 
         Public ReadOnly Property ModuleId As Integer
@@ -49,8 +48,7 @@ Namespace DotNetNuke.Entities.Modules
 
         Public ReadOnly Property UserInfo As Users.UserInfo
             Get
-                If _userInfo Is Nothing Then _userInfo = Users.UserController.GetCurrentUserInfo()
-                Return _userInfo
+                Return Users.UserController.GetCurrentUserInfo()
             End Get
         End Property
 
@@ -128,11 +126,15 @@ Namespace DotNetNuke.Entities.Users
             Return GetUserWhere("Username", Username)
         End Function
 
-        ''' <summary>The signed-in user (forms cookie), or an anonymous one with UserID -1.</summary>
+        ''' <summary>The signed-in user (forms cookie), or an anonymous one with UserID -1; read once a request.</summary>
         Public Shared Function GetCurrentUserInfo() As UserInfo
-            Dim objUser As UserInfo = Nothing
-            If HttpContext.Current.Request.IsAuthenticated Then objUser = GetUserByName(HttpContext.Current.User.Identity.Name)
-            Return If(objUser, New UserInfo)
+            Dim context As HttpContext = HttpContext.Current
+            If context.Items("UserInfo") Is Nothing Then
+                Dim objUser As UserInfo = Nothing
+                If context.Request.IsAuthenticated Then objUser = GetUserByName(context.User.Identity.Name)
+                context.Items("UserInfo") = If(objUser, New UserInfo)
+            End If
+            Return CType(context.Items("UserInfo"), UserInfo)
         End Function
     End Class
 End Namespace

@@ -46,12 +46,7 @@ Namespace DotNetNuke.Data
 
         Public Function Rows(ByVal sql As String, ByVal ParamArray values As Object()) As System.Data.DataTable
             Dim table As New System.Data.DataTable
-            Using cn As New MySqlConnector.MySqlConnection(DotNetNuke.Common.Utilities.Config.GetConnectionString())
-                Dim cmd As New MySqlConnector.MySqlCommand(sql.Replace("{t}", Prefix()), cn)
-                For i As Integer = 0 To values.Length - 1
-                    cmd.Parameters.AddWithValue("@p" & i, values(i))
-                Next
-                cn.Open()
+            Using cmd As MySqlConnector.MySqlCommand = Microsoft.ApplicationBlocks.Data.SqlHelper.CreateCommand(DotNetNuke.Common.Utilities.Config.GetConnectionString(), sql.Replace("{t}", Prefix()), values), cn As MySqlConnector.MySqlConnection = cmd.Connection
                 table.Load(cmd.ExecuteReader())
             End Using
             Return table

@@ -13,8 +13,14 @@ Namespace DotNetNuke.Services.Localization
         ''' <summary>The value of key in ResourceFile & ".resx"; a key with no dot is read as key & ".Text".</summary>
         Public Shared Function GetString(ByVal key As String, ByVal ResourceFile As String) As String
             If key.IndexOf("."c) < 0 Then key &= ".Text"
-            Dim doc As New XmlDocument
-            doc.Load(HttpContext.Current.Server.MapPath(ResourceFile & ".resx"))
+            ' Each file is parsed once and kept until it changes.
+            Dim path As String = HttpContext.Current.Server.MapPath(ResourceFile & ".resx")
+            Dim doc As XmlDocument = CType(HttpRuntime.Cache(path), XmlDocument)
+            If doc Is Nothing Then
+                doc = New XmlDocument
+                doc.Load(path)
+                HttpRuntime.Cache.Insert(path, doc, New Caching.CacheDependency(path))
+            End If
             For Each node As XmlNode In doc.SelectNodes("/root/data")
                 If node.Attributes("name").Value = key Then Return node.SelectSingleNode("value").InnerText
             Next
