@@ -91,7 +91,9 @@ Public Class PageTests
         Dim registeredHeld As Integer = Portal.NewModule("All Users", Sub(s) s.MustApproveComments = True)
         alice.Prefix = "ctr" & registeredHeld & "$"
         alice.Open(Url(registeredHeld))
-        Assert.Contains("1 Comment(s)", alice.PostBack("cmdAddComment", "txtComment", "Held for others"))
+        Dim ownPending As String = alice.PostBack("cmdAddComment", "txtComment", "Held for others")
+        Assert.Contains("1 Comment(s)", ownPending)
+        Assert.DoesNotContain("btApproveComment", ownPending)
         Dim admin As New Browser(registeredHeld)
         admin.SignIn("admin")
         admin.Open(Url(registeredHeld))
@@ -176,6 +178,10 @@ Public Class PageTests
         admin.PostBack("lstComments$ctl01$btEditComment")
         Assert.Contains("1 Comment(s)", admin.PostBack("cmdDeleteComment"))
         Assert.Null(CommentsController.GetComment(kept))
+
+        admin.PostBack("lstComments$ctl00$btEditComment")
+        CommentsController.DeleteComment(pending)
+        Assert.Contains("NormalRed", admin.PostBack("cmdAddComment", "txtComment", "Edited meanwhile"))
     End Sub
 
     <Fact>
@@ -205,7 +211,7 @@ Public Class PageTests
         Dim browser As New Browser(id)
         browser.SignIn("alice")
         Dim html As String = browser.Open(Url(id))
-        Assert.Contains("http://www.gravatar.com/avatar/" & Hash("alice@example.com") & "?s=80&amp;r=PG&amp;d=http://img.example/me.png", html)
+        Assert.Contains("http://www.gravatar.com/avatar/" & Hash("alice@example.com") & "?s=80&amp;r=PG&amp;d=http%3a%2f%2fimg.example%2fme.png", html)
         Assert.Contains("hex_md5(ctr" & id & "_txtEmail.value)", html)
 
         Dim node As New ProcessStartInfo("node", "-e ""const c = {}; require('vm').runInNewContext(require('fs').readFileSync(0, 'utf8'), c); console.log(c.hex_md5('alice@example.com'))""") With

@@ -202,7 +202,7 @@ Namespace Controls
                                 Settings.DateFormat, _
                                 PortalSettings.TimeZoneOffset, False)
 
-            If Not objComment.Approved Then
+            If Not objComment.Approved And Me.CanModerate Then
                 lnkApproveComment.Visible = True
             Else
                 lnkApproveComment.Visible = False
@@ -259,11 +259,13 @@ Namespace Controls
                         cmdDeleteComment.Visible = True
                     End If
                 Case Else
-                    If e.CommandName = "ApproveComment" Then
+                    If e.CommandName = "ApproveComment" And Me.CanModerate Then
                         Dim objComment As CommentInfo = CommentsController.GetComment(Integer.Parse(CStr(e.CommandArgument)))
 
-                        objComment.Approved = True
-                        CommentsController.UpdateComment(objComment)
+                        If Not objComment Is Nothing Then
+                            objComment.Approved = True
+                            CommentsController.UpdateComment(objComment)
+                        End If
                         BindCommentsList()
                     End If
             End Select
@@ -336,7 +338,7 @@ Namespace Controls
                     BindCommentsList()
                 End If
             Catch exc As Exception
-
+                ProcessModuleLoadException(Me, exc)
             End Try
         End Sub
 
@@ -483,7 +485,7 @@ Namespace Controls
             nontop_defaultimg = GravatarURLPrefix()
             If strDefaultImageUrl <> String.Empty Then
                 If strDefaultImageUrl = "custom" Then
-                    orig_defaultimg = strCustomUrl
+                    orig_defaultimg = HttpUtility.UrlEncode(strCustomUrl)
                 Else
                     orig_defaultimg = strDefaultImageUrl
                 End If
