@@ -367,7 +367,7 @@ Namespace Controls
             If Not Page.ClientScript.IsClientScriptBlockRegistered("GR_MD5") Then
                 Dim strHeader As String
                 strHeader = "<script src=""" + Me.ControlPath + "js/MD5.js"" type=""text/javascript""></script>"
-                Page.ClientScript.RegisterClientScriptBlock(GetType(String), "SB_MD5", strHeader)
+                Page.ClientScript.RegisterClientScriptBlock(GetType(String), "GR_MD5", strHeader)
             End If
             Dim strEmailUrl As String = "'" + GravatarURLPrefix() + "' + hex_md5(" + txtEmail.ClientID + ".value) + '" + GravatarURLSuffix() + "'"
             Dim strIpUrl As String = "'" + GravatarURLPrefix() + "' + hex_md5(" + txtClientIP.ClientID + ".value) + '" + GravatarURLSuffix() + "'"
