@@ -371,7 +371,6 @@ Namespace Controls
             End If
             Dim strEmailUrl As String = "'" + GravatarURLPrefix() + "' + hex_md5(" + txtEmail.ClientID + ".value) + '" + GravatarURLSuffix() + "'"
             Dim strIpUrl As String = "'" + GravatarURLPrefix() + "' + hex_md5(" + txtClientIP.ClientID + ".value) + '" + GravatarURLSuffix() + "'"
-            Dim strNotFoundUrl As String = "'" + GravatarURLPrefix() + "b6267c6fe44b457964aed2218e3ef8fe" + GravatarURLSuffix() + "'"
             txtEmail.Attributes.Add("onchange", "javascript:if(" + txtEmail.ClientID + ".value.length > 5) {" & imgGravatarPreview.ClientID & ".src=" + strEmailUrl + ";}else{" & imgGravatarPreview.ClientID & ".src=" + strIpUrl + ";}")
             imgGravatarPreview.ImageUrl = GetGravatarUrl(txtEmail.Text)
         End Sub
@@ -447,7 +446,6 @@ Namespace Controls
 
 
         Private Function GetGravatarUrl(ByVal email As String) As String
-            Dim strDefaultImageUrl As String = Me.Settings.GravatarDefaultImageUrl
             Dim strHashCode As String
             If email <> String.Empty Then
                 strHashCode = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(email.ToLower, "md5").ToLower
@@ -476,24 +474,18 @@ Namespace Controls
             Dim strDefaultImageUrl As String = Me.Settings.GravatarDefaultImageUrl
             Dim strCustomUrl As String = Me.Settings.GravatarCustomUrl
 
-            Dim nontop_defaultimg As String
-            Dim suffix As String
-            Dim orig_defaultimg As String
-            Dim nontop_imgwidth As String
+            Dim strDefaultImage As String
 
-            nontop_imgwidth = strImageWidth
-            nontop_defaultimg = GravatarURLPrefix()
             If strDefaultImageUrl <> String.Empty Then
                 If strDefaultImageUrl = "custom" Then
-                    orig_defaultimg = HttpUtility.UrlEncode(strCustomUrl)
+                    strDefaultImage = HttpUtility.UrlEncode(strCustomUrl)
                 Else
-                    orig_defaultimg = strDefaultImageUrl
+                    strDefaultImage = strDefaultImageUrl
                 End If
             Else
-                orig_defaultimg = HttpUtility.UrlEncode(String.Format("{0}{1}?size={2}", nontop_defaultimg, "b6267c6fe44b457964aed2218e3ef8fe", nontop_imgwidth))
+                strDefaultImage = HttpUtility.UrlEncode(String.Format("{0}{1}?size={2}", GravatarURLPrefix(), "b6267c6fe44b457964aed2218e3ef8fe", strImageWidth))
             End If
-            suffix = String.Format("?s={0}&r={1}&d={2}", nontop_imgwidth, strRating, orig_defaultimg)
-            Return suffix
+            Return String.Format("?s={0}&r={1}&d={2}", strImageWidth, strRating, strDefaultImage)
         End Function
 
         Private Sub sendMail(ByVal Comment As CommentInfo)
