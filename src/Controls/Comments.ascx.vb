@@ -129,7 +129,6 @@ Namespace Controls
                     trGravatarEmail.Visible = Settings.ShowGravatars
                     trCommentWebsite.Visible = Settings.ShowWebsite
                     trCommentTitle.Visible = Settings.ShowCommentTitle
-                    trGravatarEmail.Visible = Settings.ShowGravatars
                     trUseGravatar.Visible = Settings.ShowGravatars
                     tdGravatarPreview.Visible = Settings.ShowGravatars
 
@@ -352,8 +351,7 @@ Namespace Controls
 
         Private Sub cmdLogin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLogin.Click
 
-            Dim strURL As String = DotNetNuke.Common.Globals.NavigateURL("login", New String() {("EntryId=" + Query.EntryId.ToString())} _
-                        )
+            Dim strURL As String = DotNetNuke.Common.Globals.NavigateURL("login", New String() {"EntryId=" + Query.EntryId.ToString()})
             Response.Redirect(strURL, True)
 
         End Sub
