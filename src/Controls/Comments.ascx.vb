@@ -433,13 +433,13 @@ Namespace Controls
 
         End Sub
 
-        Private Function GetMonth(ByVal strDate As DateTime, ByVal TimeZone As Integer) As String
+        Private Function GetMonth(ByVal dtDate As DateTime, ByVal TimeZone As Integer) As String
             Dim dtfDateTimeFormat As DateTimeFormatInfo = Thread.CurrentThread.CurrentUICulture.DateTimeFormat
-            GetMonth = dtfDateTimeFormat.AbbreviatedMonthNames(Thread.CurrentThread.CurrentUICulture.Calendar.GetMonth(strDate.AddMinutes(TimeZone)) - 1)
+            GetMonth = dtfDateTimeFormat.AbbreviatedMonthNames(Thread.CurrentThread.CurrentUICulture.Calendar.GetMonth(dtDate.AddMinutes(TimeZone)) - 1)
         End Function
 
-        Private Function GetDay(ByVal strDate As DateTime, ByVal TimeZone As Integer) As String
-            GetDay = Thread.CurrentThread.CurrentUICulture.Calendar.GetDayOfMonth(strDate.AddMinutes(TimeZone)).ToString()
+        Private Function GetDay(ByVal dtDate As DateTime, ByVal TimeZone As Integer) As String
+            GetDay = Thread.CurrentThread.CurrentUICulture.Calendar.GetDayOfMonth(dtDate.AddMinutes(TimeZone)).ToString()
         End Function
 
 
